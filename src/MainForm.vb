@@ -200,7 +200,7 @@ ErrHandler:
 
         Dim instrHandle As Integer
         Dim byte_count As Integer
-        Dim ret As Short
+        Dim ret As Integer
         Dim RTKN As String
         Dim DVAL As Integer
         Dim GTKNBrd As String
@@ -217,6 +217,7 @@ ErrHandler:
         cmdLock.Enabled = False
         cmdUnLock.Enabled = False
         cmdSDC.Enabled = False
+        cmdDT.Enabled = False
         cmdSpoll.Enabled = False
         ckCR.Enabled = False
         ckLF.Enabled = False
