@@ -224,13 +224,13 @@ Public Module visa32
             Case VI_SUCCESS
                 SetText(desc, "VI_SUCCESS: Operation completed successfully. ")
             Case VI_SUCCESS_MAX_CNT
-                SetText(desc, "VI_SUCCESS_MAX_CNT: The number of bytes read is equal to the count asked for; more data may wait. ")
+                SetText(desc, "VI_SUCCESS_MAX_CNT: The count asked for was read; more data may wait. ")
             Case VI_SUCCESS_NESTED_EXCLUSIVE
                 SetText(desc, "VI_SUCCESS_NESTED_EXCLUSIVE: The session holds more than one exclusive lock. ")
             Case VI_ERROR_INV_OBJECT
                 SetText(desc, "VI_ERROR_INV_OBJECT: The given session or object reference is invalid. ")
             Case VI_ERROR_RSRC_NFOUND
-                SetText(desc, "VI_ERROR_RSRC_NFOUND: Insufficient location information or resource not present in the system. ")
+                SetText(desc, "VI_ERROR_RSRC_NFOUND: The resource is not present in the system. ")
             Case VI_ERROR_TMO
                 SetText(desc, "VI_ERROR_TMO: Timeout expired before operation completed. ")
             Case VI_ERROR_NSUP_ATTR
