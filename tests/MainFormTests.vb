@@ -39,6 +39,12 @@ Public Class MainFormTests
         End While
     End Sub
 
+    ' The error line is shown and names the VISA status.
+    Private Sub AssertErrorLine(ByVal status As String)
+        Assert.True(form.txtError.Visible)
+        Assert.StartsWith("*** Error: " & status, form.txtError.Text)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         form.Dispose()
     End Sub
@@ -79,8 +85,7 @@ Public Class MainFormTests
         Start("")
         form.optRes3.PerformClick()
         Assert.Empty(form.combVRsrc.Items)
-        Assert.True(form.txtError.Visible)
-        Assert.StartsWith("*** Error: VI_ERROR_RSRC_NFOUND", form.txtError.Text)
+        AssertErrorLine("VI_ERROR_RSRC_NFOUND")
     End Sub
 
     <Fact>
@@ -105,8 +110,7 @@ Public Class MainFormTests
         Linked()
         form.combDev.Text = "7"
         form.cmdLinki.PerformClick()
-        Assert.True(form.txtError.Visible)
-        Assert.StartsWith("*** Error: VI_ERROR_RSRC_NFOUND", form.txtError.Text)
+        AssertErrorLine("VI_ERROR_RSRC_NFOUND")
         Assert.Equal(0L, form.udlink)
         Assert.All(DeviceButtons(), Sub(b) Assert.False(b.Enabled, b.Name))
     End Sub
@@ -135,8 +139,7 @@ Public Class MainFormTests
         form.cmdRead.PerformClick()
         Assert.Equal("0<lf>" & vbCrLf & "Byte count=  2", form.txtResults.Text)
         form.cmdRead.PerformClick()
-        Assert.True(form.txtError.Visible)
-        Assert.StartsWith("*** Error: VI_ERROR_TMO", form.txtError.Text)
+        AssertErrorLine("VI_ERROR_TMO")
     End Sub
 
     <Fact>
@@ -166,8 +169,7 @@ Public Class MainFormTests
     Public Sub UnlockWithoutLockShowsError()
         Linked()
         form.cmdUnLock.PerformClick()
-        Assert.True(form.txtError.Visible)
-        Assert.StartsWith("*** Error: VI_ERROR_SESN_NLOCKED", form.txtError.Text)
+        AssertErrorLine("VI_ERROR_SESN_NLOCKED")
     End Sub
 
     <Fact>
@@ -178,7 +180,7 @@ Public Class MainFormTests
         form.cmdSDC.PerformClick()
         Assert.Equal("Device Clear sent to device 5", form.txtResults.Text)
         form.cmdRead.PerformClick()
-        Assert.StartsWith("*** Error: VI_ERROR_TMO", form.txtError.Text)
+        AssertErrorLine("VI_ERROR_TMO")
     End Sub
 
     <Fact>
