@@ -6,7 +6,7 @@ Friend Class MainForm
     Dim defrm As Long
     Dim vi As Long
     Dim strRes As String
-    Dim strVisaErr As New System.Text.StringBuilder
+    Dim strVisaErr As New System.Text.StringBuilder(100)
     Dim strMatch As New System.Text.StringBuilder
     Dim CmdStr As String
     Dim SPACE80S As String
@@ -147,9 +147,10 @@ Friend Class MainForm
         Dim NxtCode As Integer
         SearchStr = "?*INSTR"        'find all recognized instruments.
 
-        ' The blank StringBuilder gives viFindRsrc a buffer to write the resource name into. The
-        ' name ends at the first null character, which is cut off below.
-        strMatch = New StringBuilder("                                                 ")
+        ' The blank StringBuilder gives viFindRsrc a buffer of 256 characters, VISA's longest
+        ' resource name, to write the name into. The name ends at the first null character, which
+        ' is cut off below.
+        strMatch = New StringBuilder("                                                 ", 256)
         Me.status = visa32.viFindRsrc(defrm, SearchStr, findlist, NUM, strMatch)
         If status < 0 Then
             '  If the viFindRsrc() or the Connect USB Device command failed then we get an error statement.
@@ -166,7 +167,7 @@ Friend Class MainForm
                 End If
                 combVRsrc.Items.Add(retval)
                 For NxtCode = 1 To NUM - 1                          'Look for additional instruments if found.
-                    strMatch = New StringBuilder("                                                 ")
+                    strMatch = New StringBuilder("                                                 ", 256)
                     status = visa32.viFindNext(findlist, strMatch)  'Find more Devices that match the search criteria
                     If status < 0 Then
                         GoTo ErrHandler                                 'If viFindNext() failed then we report the error.
@@ -397,7 +398,6 @@ ErrHandler:
         Dim byt() As Byte
         Dim strRead As String
         Dim CR As Short
-        Dim SIZE As Short
         Dim num_read As Integer
 
         'Clear Results and Error Fields
@@ -450,22 +450,20 @@ ErrHandler:
             Else
                 ' With Display All, every CR and LF is replaced by a visible "<cr>" or "<lf>"
                 ' marker. All CRs are handled before any LF.
-                SIZE = Len(strRead)
                 While InStr(strRead, Chr(13)) <> 0       'check for CR
                     CR = InStr(strRead, Chr(13))
                     If CR = 1 Then
-                        strRead = "<cr>" & Mid(strRead, 2, SIZE - 2)
+                        strRead = "<cr>" & Mid(strRead, 2)
                     Else
-                        strRead = Mid(strRead, 1, CR - 1) & "<cr>" & Mid(strRead, CR + 1, SIZE - CR - 1)
+                        strRead = Mid(strRead, 1, CR - 1) & "<cr>" & Mid(strRead, CR + 1)
                     End If
                 End While
-                SIZE = Len(strRead)
                 While InStr(strRead, Chr(10)) <> 0       'check for LF
                     CR = InStr(strRead, Chr(10))
                     If CR = 1 Then
-                        strRead = "<lf>" & Mid(strRead, 2, SIZE - 2)
+                        strRead = "<lf>" & Mid(strRead, 2)
                     Else
-                        strRead = Mid(strRead, 1, CR - 1) & "<lf>" & Mid(strRead, CR + 1, SIZE - CR - 1)
+                        strRead = Mid(strRead, 1, CR - 1) & "<lf>" & Mid(strRead, CR + 1)
                     End If
                 End While
             End If

@@ -60,9 +60,12 @@ Public Module visa32
         Return Nothing
     End Function
 
+    ' desc stands for the caller's native buffer, which holds desc.Capacity characters: text past
+    ' that is cut off here, where the real library would write beyond the buffer.
     Private Sub SetText(ByVal desc As StringBuilder, ByVal text As String)
+        Dim room As Integer = desc.Capacity
         desc.Length = 0
-        desc.Append(text)
+        desc.Append(text, 0, Math.Min(text.Length, room))
     End Sub
 
     Public Function viOpenDefaultRM(ByRef sesn As Integer) As Integer

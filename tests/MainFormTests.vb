@@ -3,7 +3,10 @@
 Public Class MainFormTests
     Implements IDisposable
 
-    Private Const Instruments As String = "GPIB0::5::INSTR;GPIB0::5::12::INSTR;TCPIP::127.0.0.1::inst0::INSTR"
+    Private Const Instruments As String = "GPIB0::5::INSTR;GPIB0::5::12::INSTR;TCPIP::127.0.0.1::inst0::INSTR;" & LongUsb
+    ' A USB instrument with a long serial number: 58 characters, so its *IDN? reply fills the
+    ' 100-byte read buffer exactly.
+    Private Const LongUsb As String = "USB0::0x0957::0x1796::MY521601180123456789012345678::INSTR"
     Private form As MainForm
 
     Private Function Start(ByVal resources As String) As MainForm
@@ -75,9 +78,9 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub VisaSearchListsEveryInstrument()
-        Start("GPIB0::7::INSTR;ASRL1::INSTR")
+        Start("GPIB0::7::INSTR;ASRL1::INSTR;" & LongUsb)
         form.optRes3.PerformClick()
-        Assert.Equal({"GPIB0::7::INSTR", "ASRL1::INSTR"}, form.combVRsrc.Items.Cast(Of String)())
+        Assert.Equal({"GPIB0::7::INSTR", "ASRL1::INSTR", LongUsb}, form.combVRsrc.Items.Cast(Of String)())
     End Sub
 
     <Fact>
@@ -140,6 +143,13 @@ Public Class MainFormTests
         Assert.Equal("0<lf>" & vbCrLf & "Byte count=  2", form.txtResults.Text)
         form.cmdRead.PerformClick()
         AssertErrorLine("VI_ERROR_TMO")
+        ' A reply whose line end is the buffer's last byte.
+        form.optRes3.PerformClick()
+        form.combVRsrc.Text = LongUsb
+        form.cmdLinki.PerformClick()
+        Send("*idn?")
+        form.cmdRead.PerformClick()
+        Assert.Equal("VISA stand-in,Simulated instrument " & LongUsb & ",0,1.0<lf>" & vbCrLf & "Byte count=  100", form.txtResults.Text)
     End Sub
 
     <Fact>
