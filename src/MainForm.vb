@@ -96,8 +96,7 @@ Friend Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Handles Click, not CheckedChanged. Each click inserts the entries again without clearing the
-    ''' list.
+    ''' Handles Click, not CheckedChanged. Each click fills the list anew.
     ''' </summary>
     Private Sub optRes1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes1.Click
         'TCPIP
@@ -107,13 +106,14 @@ Friend Class MainForm
 
         ResType = "TCPIP"             'Communicate using TCPIP'
         txtIPAddr.Text = "192.168.0.254"          'Default instrument IP address'
+        combInst.Items.Clear()
         combInst.Items.Insert(0, "inst0")
         combInst.Items.Insert(1, "inst1")
-        combInst.Items.IndexOf(0)
+        combInst.SelectedIndex = 0
     End Sub
 
     ''' <summary>
-    ''' Each click inserts the 30 addresses again without clearing combDev.
+    ''' Each click fills combDev anew with the 30 addresses.
     ''' </summary>
     Private Sub optRes2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes2.Click
         'GPIB
@@ -124,14 +124,16 @@ Friend Class MainForm
         Dim counter As Integer
         Dim lower As Integer
         ' Lists GPIB primary addresses 1 to 30, where address n sits at index n - 1.
+        combDev.Items.Clear()
         For counter = 1 To 30
             lower = counter
             combDev.Items.Insert(lower - 1, counter)
         Next
-        combDev.Items.IndexOf(3)
+        combDev.SelectedIndex = 3
         txtIPAddr.Text = ""          'Clear the IP address field'
+        combInst.Items.Clear()
         combInst.Items.Insert(0, "")
-        combInst.Items.IndexOf(0)
+        combInst.SelectedIndex = 0
     End Sub
 
     Private Sub optRes3_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes3.Click
@@ -146,6 +148,7 @@ Friend Class MainForm
         Dim NUM As Object = 0
         Dim NxtCode As Integer
         SearchStr = "?*INSTR"        'find all recognized instruments.
+        combVRsrc.Items.Clear()
 
         ' The blank StringBuilder gives viFindRsrc a buffer of 256 characters, VISA's longest
         ' resource name, to write the name into. The name ends at the first null character, which
@@ -170,6 +173,7 @@ Friend Class MainForm
                     strMatch = New StringBuilder("                                                 ", 256)
                     status = visa32.viFindNext(findlist, strMatch)  'Find more Devices that match the search criteria
                     If status < 0 Then
+                        visa32.viClose(findlist)
                         GoTo ErrHandler                                 'If viFindNext() failed then we report the error.
                     End If
                     retval = strMatch.ToString                  'If there is a device found, then fill the return string
@@ -182,7 +186,7 @@ Friend Class MainForm
             ' The find list is a VISA session of its own and is closed once all matches are
             ' listed.
             visa32.viClose(findlist)               'Finally, we close the  Find List to end the search.
-            combVRsrc.Items.IndexOf(0)
+            If NUM > 0 Then combVRsrc.SelectedIndex = 0
             Exit Sub
         End If
 ErrHandler:
@@ -475,6 +479,11 @@ ErrHandler:
                 txtResults.Text = txtResults.Text + NewLine + "Byte count= " + Str(byte_cnt)
             End If
             Exit Sub
+        End If
+        If ckAutoLock.CheckState = CheckState.Checked Then          'A failed read unlocks too
+            visa32.viUnlock(udlink)
+            lbliLock.Visible = False
+            Sendlock = 0
         End If
         visa32.viStatusDesc(defrm, status, strVisaErr)
         Errstr = strVisaErr.ToString()
