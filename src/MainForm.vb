@@ -96,9 +96,9 @@ Friend Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Handles Click, not CheckedChanged. Each click fills the list anew.
+    ''' Each click fills the list anew.
     ''' </summary>
-    Private Sub optRes1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes1.Click
+    Private Sub optRes1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes1.Click
         'TCPIP
 
         Me.optRes2.Checked = False   'turn off GPIB button choice'
@@ -115,7 +115,7 @@ Friend Class MainForm
     ''' <summary>
     ''' Each click fills combDev anew with the 30 addresses.
     ''' </summary>
-    Private Sub optRes2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes2.Click
+    Private Sub optRes2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes2.Click
         'GPIB
 
         Me.optRes1.Checked = False   'turn off TCPIP button choice'
@@ -136,7 +136,7 @@ Friend Class MainForm
         combInst.SelectedIndex = 0
     End Sub
 
-    Private Sub optRes3_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes3.Click
+    Private Sub optRes3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRes3.Click
         'ASRL*::INSTR: via USB-to-RS232 adapter
 
         Me.optRes1.Checked = False         'turn off TCPIP button choice'
@@ -346,8 +346,8 @@ ErrHandler:
         If ckAutoLock.CheckState = CheckState.Checked Then
             Call Me.cmdLock_Click(cmdLock, New System.EventArgs())
         End If
-        ' Sendlock is set even when auto-lock is off. ckAutoLock_CheckedChanged then refuses to
-        ' turn auto-lock on until an unlock or a failed loop clears it.
+        ' Sendlock is set even when auto-lock is off. ckAutoLock_Click then refuses to turn
+        ' auto-lock on until an unlock or a failed loop clears it.
         Sendlock = 1
 
         'Set string to send command
@@ -708,10 +708,10 @@ ErrHandler:
     End Sub
 
     ''' <summary>
-    ''' Handles Click, so it runs only on user clicks. Auto-lock cannot be switched on while
-    ''' Sendlock is 1. While auto-lock is on, the manual Lock and Unlock buttons are disabled.
+    ''' Runs only on user clicks, not when code sets CheckState. Auto-lock cannot be switched on
+    ''' while Sendlock is 1. While auto-lock is on, the manual Lock and Unlock buttons are disabled.
     ''' </summary>
-    Private Sub ckAutoLock_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ckAutoLock.Click
+    Private Sub ckAutoLock_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ckAutoLock.Click
         If ckAutoLock.CheckState = CheckState.Checked Then
             If Sendlock = 1 Then
                 ckAutoLock.CheckState = CheckState.Unchecked
