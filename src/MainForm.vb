@@ -206,9 +206,9 @@ ErrHandler:
         Dim instrHandle As Integer
         Dim byte_count As Integer
         Dim ret As Integer
-        Dim RTKN As String
-        Dim DVAL As Integer
-        Dim GTKNBrd As String
+        Dim IPAddr As String
+        Dim DevLen As Integer
+        Dim SecAddr As String
         Dim enc As System.Text.UTF8Encoding = New System.Text.UTF8Encoding()
 
         'Clear Results and Error Fields'
@@ -244,20 +244,20 @@ ErrHandler:
         'Set string to send open command'
         If ResType = "TCPIP" Then                   'For TCPIP Access 
             Device = Me.combInst.Text
-            RTKN = txtIPAddr.Text
-            CmdStr = "TCPIP::" + RTKN & "::" + Device + "::INSTR"           'TCPIP String
+            IPAddr = txtIPAddr.Text
+            CmdStr = "TCPIP::" + IPAddr & "::" + Device + "::INSTR"           'TCPIP String
         ElseIf ResType = "GPIB" Then                'For GPIB Access 
             ' Text of one or two characters is taken as the primary address alone. Longer text is
             ' split so that its last two characters become the secondary address. For example, "5"
             ' gives "GPIB0::5::INSTR" and "512" gives "GPIB0::5::12::INSTR".
-            DVAL = Len(combDev.Text)
-            If DVAL <= 2 Then                               'Get Device ID
+            DevLen = Len(combDev.Text)
+            If DevLen <= 2 Then                               'Get Device ID
                 Device = Me.combDev.Text
                 CmdStr = "GPIB0::" + Device + "::INSTR"                           'GPIB-USB String
             Else                                          'Construct Token String     
-                Device = Mid(combDev.Text, 1, DVAL - 2)
-                GTKNBrd = Mid(combDev.Text, DVAL - 1, 2)
-                CmdStr = "GPIB0::" + Device + "::" + GTKNBrd + "::INSTR"
+                Device = Mid(combDev.Text, 1, DevLen - 2)
+                SecAddr = Mid(combDev.Text, DevLen - 1, 2)
+                CmdStr = "GPIB0::" + Device + "::" + SecAddr + "::INSTR"
             End If
         ElseIf ResType = "VISA" Then                'For VISA Access
             'Then VISA or ASRL Access              'Already have string for open command 
@@ -401,7 +401,7 @@ ErrHandler:
         Dim enc_ascii As System.Text.ASCIIEncoding = New System.Text.ASCIIEncoding()
         Dim byt() As Byte
         Dim strRead As String
-        Dim CR As Short
+        Dim TermPos As Short
         Dim num_read As Integer
 
         'Clear Results and Error Fields
@@ -442,32 +442,32 @@ ErrHandler:
             If ckDispAll.CheckState = CheckState.Unchecked Then
                 '  We only want to display the string before the terminator  
                 '  while sending queries to the scope.
-                CR = InStr(strRead, Chr(13))
-                If CR <> 0 Then          'Check for CR
-                    strRead = Microsoft.VisualBasic.Left(strRead, CR - 1)
+                TermPos = InStr(strRead, Chr(13))
+                If TermPos <> 0 Then          'Check for CR
+                    strRead = Microsoft.VisualBasic.Left(strRead, TermPos - 1)
                 Else
-                    CR = InStr(strRead, Chr(10)) 'Check for LF
-                    If CR <> 0 Then
-                        strRead = Microsoft.VisualBasic.Left(strRead, CR - 1)
+                    TermPos = InStr(strRead, Chr(10)) 'Check for LF
+                    If TermPos <> 0 Then
+                        strRead = Microsoft.VisualBasic.Left(strRead, TermPos - 1)
                     End If
                 End If
             Else
                 ' With Display All, every CR and LF is replaced by a visible "<cr>" or "<lf>"
                 ' marker. All CRs are handled before any LF.
                 While InStr(strRead, Chr(13)) <> 0       'check for CR
-                    CR = InStr(strRead, Chr(13))
-                    If CR = 1 Then
+                    TermPos = InStr(strRead, Chr(13))
+                    If TermPos = 1 Then
                         strRead = "<cr>" & Mid(strRead, 2)
                     Else
-                        strRead = Mid(strRead, 1, CR - 1) & "<cr>" & Mid(strRead, CR + 1)
+                        strRead = Mid(strRead, 1, TermPos - 1) & "<cr>" & Mid(strRead, TermPos + 1)
                     End If
                 End While
                 While InStr(strRead, Chr(10)) <> 0       'check for LF
-                    CR = InStr(strRead, Chr(10))
-                    If CR = 1 Then
+                    TermPos = InStr(strRead, Chr(10))
+                    If TermPos = 1 Then
                         strRead = "<lf>" & Mid(strRead, 2)
                     Else
-                        strRead = Mid(strRead, 1, CR - 1) & "<lf>" & Mid(strRead, CR + 1)
+                        strRead = Mid(strRead, 1, TermPos - 1) & "<lf>" & Mid(strRead, TermPos + 1)
                     End If
                 End While
             End If
@@ -493,23 +493,23 @@ ErrHandler:
     End Sub
 
     ''' <summary>
-    ''' Takes an exclusive lock on the open session. WhoLock is the timeout, so the call waits up to
-    ''' 30000 ms (30 s) for another holder to release it.
+    ''' Takes an exclusive lock on the open session. The call waits up to LockTimeout, 30000 ms
+    ''' (30 s), for another holder to release it.
     ''' </summary>
     Private Sub cmdLock_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLock.Click
-        Dim ActLock As Integer, WhoLock As Integer
+        Dim LockType As Integer, LockTimeout As Integer
         Dim DELAYS As String, ACCESSKEY As String
         Dim END_KEY As Integer
         Dim acckey As System.Text.StringBuilder = New System.Text.StringBuilder
-        ActLock = 1
-        WhoLock = 30000
+        LockType = 1
+        LockTimeout = 30000
         DELAYS = 0
         END_KEY = 0
 
         ACCESSKEY = CStr(END_KEY)
 
         acckey = New StringBuilder(ACCESSKEY)
-        status = visa32.viLock(udlink, ActLock, WhoLock, ACCESSKEY, acckey)
+        status = visa32.viLock(udlink, LockType, LockTimeout, ACCESSKEY, acckey)
         If status < 0 Then
         Else
             txtError.Visible = False
