@@ -4,12 +4,9 @@ Imports System.Text
 Friend Class MainForm
 
     Dim defrm As Long
-    Dim vi As Long
-    Dim strRes As String
     Dim strVisaErr As New System.Text.StringBuilder(100)
     Dim strMatch As New System.Text.StringBuilder
     Dim CmdStr As String
-    Dim SPACE80S As String
 
     'Flags and Variables used in Command Driver Routine
     Public udlink As Long
@@ -64,7 +61,6 @@ Friend Class MainForm
             optRes3.Enabled = True
             lbliLock.Visible = False
             lblKeepAliveMsg.Visible = False
-            SPACE80S = Space(100)         'Builds a blank string of 100 characters
             NewLine = vbCrLf              'Builds the line break used for the Byte Count display
             txtError.Text = ""            'Clears the Error Field
             txtResults.Text = ""          'Clears the Device Response Field
@@ -122,12 +118,10 @@ Friend Class MainForm
         Me.optRes3.Checked = False   'turn off VISA button choice'
         ResType = "GPIB"             'Communicate using the NI GPIB-USB-HS'
         Dim counter As Integer
-        Dim lower As Integer
         ' Lists GPIB primary addresses 1 to 30, where address n sits at index n - 1.
         combDev.Items.Clear()
         For counter = 1 To 30
-            lower = counter
-            combDev.Items.Insert(lower - 1, counter)
+            combDev.Items.Insert(counter - 1, counter)
         Next
         combDev.SelectedIndex = 3
         txtIPAddr.Text = ""          'Clear the IP address field'
@@ -145,7 +139,7 @@ Friend Class MainForm
         Dim SearchStr As String         ' Search string to pass to the viFindRsrc funtion'
         Dim findlist As Long
         Dim retval As String
-        Dim NUM As Object = 0
+        Dim NUM As Integer
         Dim NxtCode As Integer
         SearchStr = "?*INSTR"        'find all recognized instruments.
         combVRsrc.Items.Clear()
@@ -163,7 +157,6 @@ Friend Class MainForm
             If NUM = 0 Then                     '0 = no devices found
                 combVRsrc.Text = "None Found"
             Else
-                retval = ""
                 retval = strMatch.ToString           'Fill return string with device recieved by the viFindRsrc Command
                 If InStr(retval, vbNullChar) <> 0 Then                   'Remove any character after the NullChar
                     retval = Microsoft.VisualBasic.Left(retval, InStr(retval, vbNullChar) - 1)
@@ -416,9 +409,7 @@ ErrHandler:
         Flags = 0
 
         byt = enc_utf8.GetBytes(Space(100))
-        num_read = 100
-        Dim byt_cnt As Integer = num_read
-        Dim byte_cnt As Integer = byt_cnt
+        Dim byt_cnt As Integer = 100
         ' During loops the waiting message is skipped, so the result box is not overwritten on
         ' every tick.
         If CmdLoopFlag = 0 And IDNTestFlg = 0 Then
@@ -426,9 +417,9 @@ ErrHandler:
             txtResults.Refresh()
         End If
         ' On entry byt_cnt is the buffer size, 100, so at most 100 bytes are read per call.
-        ' byte_cnt receives the number actually read. The buffer was filled with spaces first, so
+        ' num_read receives the number actually read. The buffer was filled with spaces first, so
         ' the unread tail stays as spaces, and RTrim removes it below.
-        status = visa32.viRead(udlink, byt, byt_cnt, byte_cnt)
+        status = visa32.viRead(udlink, byt, byt_cnt, num_read)
         If status < 0 Then
         Else
             MsgSentFlg = 1
@@ -476,7 +467,7 @@ ErrHandler:
             If ckByteCnt.CheckState = CheckState.Checked Then
                 ' The count shown is the one returned by viRead, before any trimming or marker
                 ' replacement.
-                txtResults.Text = txtResults.Text + NewLine + "Byte count= " + Str(byte_cnt)
+                txtResults.Text = txtResults.Text + NewLine + "Byte count= " + Str(num_read)
             End If
             Exit Sub
         End If
@@ -498,15 +489,12 @@ ErrHandler:
     ''' </summary>
     Private Sub cmdLock_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLock.Click
         Dim LockType As Integer, LockTimeout As Integer
-        Dim DELAYS As String, ACCESSKEY As String
-        Dim END_KEY As Integer
-        Dim acckey As System.Text.StringBuilder = New System.Text.StringBuilder
+        Dim ACCESSKEY As String
+        Dim acckey As System.Text.StringBuilder
         LockType = 1
         LockTimeout = 30000
-        DELAYS = 0
-        END_KEY = 0
 
-        ACCESSKEY = CStr(END_KEY)
+        ACCESSKEY = "0"
 
         acckey = New StringBuilder(ACCESSKEY)
         status = visa32.viLock(udlink, LockType, LockTimeout, ACCESSKEY, acckey)
@@ -728,7 +716,6 @@ ErrHandler:
     'Non-interupting timer routine to check instrument
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Dim enc_utf8 As System.Text.UTF8Encoding = New System.Text.UTF8Encoding()
-        Dim enc_ascii As System.Text.ASCIIEncoding = New System.Text.ASCIIEncoding()
 
         Dim num_write As Long
         Dim numbyte As Long
@@ -819,7 +806,7 @@ ErrHandler:
 
         '****If we are here then there was an error.
 ErrHandler:
-        visa32.viStatusDesc(defrm, CInt(status), strVisaErr)
+        visa32.viStatusDesc(defrm, status, strVisaErr)
         Errstr = strVisaErr.ToString()
         Me.txtError.Text = "*** Error: " & Errstr & "VISA Error Message"
         txtError.Visible = True
