@@ -433,11 +433,11 @@ ErrHandler:
             If ckDispAll.CheckState = CheckState.Unchecked Then
                 '  We only want to display the string before the terminator  
                 '  while sending queries to the scope.
-                TermPos = InStr(strRead, Chr(13))
+                TermPos = InStr(strRead, vbCr)
                 If TermPos <> 0 Then          'Check for CR
                     strRead = Microsoft.VisualBasic.Left(strRead, TermPos - 1)
                 Else
-                    TermPos = InStr(strRead, Chr(10)) 'Check for LF
+                    TermPos = InStr(strRead, vbLf) 'Check for LF
                     If TermPos <> 0 Then
                         strRead = Microsoft.VisualBasic.Left(strRead, TermPos - 1)
                     End If
@@ -445,16 +445,16 @@ ErrHandler:
             Else
                 ' With Display All, every CR and LF is replaced by a visible "<cr>" or "<lf>"
                 ' marker. All CRs are handled before any LF.
-                While InStr(strRead, Chr(13)) <> 0       'check for CR
-                    TermPos = InStr(strRead, Chr(13))
+                While InStr(strRead, vbCr) <> 0       'check for CR
+                    TermPos = InStr(strRead, vbCr)
                     If TermPos = 1 Then
                         strRead = "<cr>" & Mid(strRead, 2)
                     Else
                         strRead = Mid(strRead, 1, TermPos - 1) & "<cr>" & Mid(strRead, TermPos + 1)
                     End If
                 End While
-                While InStr(strRead, Chr(10)) <> 0       'check for LF
-                    TermPos = InStr(strRead, Chr(10))
+                While InStr(strRead, vbLf) <> 0       'check for LF
+                    TermPos = InStr(strRead, vbLf)
                     If TermPos = 1 Then
                         strRead = "<lf>" & Mid(strRead, 2)
                     Else
